@@ -1,0 +1,79 @@
+Option Strict Off
+Option Explicit On
+
+Partial Class Configuration
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents LabelPays8 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays7 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays15 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays14 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays13 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays12 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays11 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays10 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays6 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays5 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays4 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays3 As System.Windows.Forms.Label
+    Friend WithEvents LabelPays9 As System.Windows.Forms.Label
+    Friend WithEvents CheckHeure As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckAltitude As System.Windows.Forms.CheckBox
+    Friend WithEvents Pays As System.Windows.Forms.TabPage
+    Friend WithEvents Ecran As System.Windows.Forms.TabPage
+    Friend WithEvents CheckImageFond As System.Windows.Forms.CheckBox
+    Friend WithEvents ButtonImageFond As System.Windows.Forms.Button
+    Friend WithEvents TextBoxImageFond As System.Windows.Forms.TextBox
+    Friend WithEvents CheckImageFondPerso As System.Windows.Forms.CheckBox
+    Friend WithEvents OuvrirFichierSon As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents OuvrirImage As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ListeCouleurs As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckAutoCnx As System.Windows.Forms.CheckBox
+    Friend WithEvents ButtonSonExces As System.Windows.Forms.Button
+    Friend WithEvents TextBoxAlerteExces As System.Windows.Forms.TextBox
+    Friend WithEvents TestAlerteExces As System.Windows.Forms.Button
+    Friend WithEvents Stats As System.Windows.Forms.TabPage
+    Friend WithEvents POI As System.Windows.Forms.TabPage
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents AnnonceUnite As System.Windows.Forms.Label
+    Friend WithEvents Annonce0 As System.Windows.Forms.Label
+    Friend WithEvents Annonce1 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label59 As System.Windows.Forms.Label
+    Friend WithEvents Label47 As System.Windows.Forms.Label
+    Friend WithEvents Label46 As System.Windows.Forms.Label
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents CheckActiveStats As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboStatsSysteme As System.Windows.Forms.ComboBox
+    Friend WithEvents Label49 As System.Windows.Forms.Label
+    Friend WithEvents CheckStatsAuto As System.Windows.Forms.CheckBox
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents Label60 As System.Windows.Forms.Label
+    Friend WithEvents CheckActivePOI As System.Windows.Forms.CheckBox
+    Friend WithEvents TextBoxXML As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents CheckPleinEcran As System.Windows.Forms.CheckBox
+    Friend WithEvents Label62 As System.Windows.Forms.Label
+    Friend WithEvents Label63 As System.Windows.Forms.Label
+    Friend WithEvents Label61 As System.Windows.Forms.Label
+    Friend WithEvents CheckAdapterLimite As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboAngle As System.Windows.Forms.ComboBox
+    Friend WithEvents ButtonXML As System.Windows.Forms.Button
+    Friend WithEvents OuvrirXML As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents NumBoxAlt As System.Windows.Forms.NumericUpDown
+End Class
