@@ -20,7 +20,7 @@ Partial Public Class Configuration
         Me.POIActif = True
         Me.POIAdapteLimite = True
         Me.POIAngleDetection = 30
-        Me.MonSon = New Commun.GLEAPI.Son()
+        Me.MonSon = New Commun.MIROVAN.Son()
 
         ' The six tables are parallel and positional: entry n in every language labels the same
         ' item. Index 0 is the confirm text ("Valider", "Ok", "Conferma") and index 1 is the

@@ -330,7 +330,7 @@ Partial Public Class Configuration
 
         ' This is the folder of the running assembly, where the default sounds and the radar XML
         ' file are expected.
-        Chemin = Assembly.GetExecutingAssembly().GetName().CodeBase
+        Chemin = Assembly.GetExecutingAssembly().Location
         RepVitLimite = Path.GetDirectoryName(Chemin)
 
         Registre = New Registry

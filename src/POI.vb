@@ -20,7 +20,7 @@ Public Class POI
         FormatNombre.NumberDecimalSeparator = "."
 
         MonAssemblage = System.Reflection.Assembly.GetExecutingAssembly
-        Dim asb As String = System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
+        Dim asb As String = System.Reflection.Assembly.GetExecutingAssembly.Location
         fullAppPath = System.IO.Path.GetDirectoryName(asb)
 
 
@@ -289,10 +289,10 @@ Public Class POI
     Dim upperColorWhite As Color = Color.FromArgb(255, 255, 255)
     Dim Brosse As New SolidBrush(Color.Black)
     Dim Crayon As New Pen(Color.Black)
-    Dim FonteMSS6 As New Font("Microsoft Sans Serif", 6, 0)
-    Dim FonteMSS7 As New Font("Microsoft Sans Serif", 7, 0)
-    Dim FonteMSS8 As New Font("Microsoft Sans Serif", 8, 0)
-    Dim FonteMSS10 As New Font("Microsoft Sans Serif", 10, 0)
+    Dim FonteMSS6 As New Font("Microsoft Sans Serif", 6, FontStyle.Regular)
+    Dim FonteMSS7 As New Font("Microsoft Sans Serif", 7, FontStyle.Regular)
+    Dim FonteMSS8 As New Font("Microsoft Sans Serif", 8, FontStyle.Regular)
+    Dim FonteMSS10 As New Font("Microsoft Sans Serif", 10, FontStyle.Regular)
     Dim FonteMSS15 As New Font("Microsoft Sans Serif", 15, FontStyle.Bold)
     Dim Premier_appel As Boolean = True
 
@@ -687,11 +687,11 @@ Public Class POI
         Crayon.Color = Color.FromArgb(48, 206, 48)
         Dim cpteur As Int32
         For cpteur = 0 To 3
-            g.DrawEllipse(Crayon, EcranRadar_00.X + (EcranRadar_00.Width / 8) * cpteur, EcranRadar_00.Y + (EcranRadar_00.Height / 8) * cpteur, EcranRadar_00.Width - (EcranRadar_00.Width / 4) * cpteur, EcranRadar_00.Height - (EcranRadar_00.Height / 4) * cpteur)
+            g.DrawEllipse(Crayon, CInt(EcranRadar_00.X + (EcranRadar_00.Width / 8) * cpteur), CInt(EcranRadar_00.Y + (EcranRadar_00.Height / 8) * cpteur), CInt(EcranRadar_00.Width - (EcranRadar_00.Width / 4) * cpteur), CInt(EcranRadar_00.Height - (EcranRadar_00.Height / 4) * cpteur))
         Next
 
         For angle As Double = 0 To Math.PI Step Math.PI / 6
-            g.DrawLine(Crayon, EcranRadar_00.CentreX + (EcranRadar_00.Width / 2) * Math.Cos(angle), EcranRadar_00.CentreY + (EcranRadar_00.Width / 2) * Math.Sin(angle), EcranRadar_00.CentreX - (EcranRadar_00.Width / 2) * Math.Cos(angle), EcranRadar_00.CentreY - (EcranRadar_00.Height / 2) * Math.Sin(angle))
+            g.DrawLine(Crayon, CInt(EcranRadar_00.CentreX + (EcranRadar_00.Width / 2) * Math.Cos(angle)), CInt(EcranRadar_00.CentreY + (EcranRadar_00.Width / 2) * Math.Sin(angle)), CInt(EcranRadar_00.CentreX - (EcranRadar_00.Width / 2) * Math.Cos(angle)), CInt(EcranRadar_00.CentreY - (EcranRadar_00.Height / 2) * Math.Sin(angle)))
         Next
 
         ' The zone is a red disc of the reach radius; a white polygon then covers all but the
@@ -701,7 +701,7 @@ Public Class POI
             f = Graphics.FromImage(Zone_detection)
             f.Clear(Color.White)
             Brosse.Color = Color.Red
-            f.FillEllipse(Brosse, EcranRadar_00.CentreX - Distance_comparaison * (EcranRadar_00.Width / 2) / Echelle(I_Echelle), EcranRadar_00.CentreY - Distance_comparaison * (EcranRadar_00.Height / 2) / Echelle(I_Echelle), Distance_comparaison * EcranRadar_00.Width / Echelle(I_Echelle), Distance_comparaison * EcranRadar_00.Height / Echelle(I_Echelle))
+            f.FillEllipse(Brosse, CInt(EcranRadar_00.CentreX - Distance_comparaison * (EcranRadar_00.Width / 2) / Echelle(I_Echelle)), CInt(EcranRadar_00.CentreY - Distance_comparaison * (EcranRadar_00.Height / 2) / Echelle(I_Echelle)), CInt(Distance_comparaison * EcranRadar_00.Width / Echelle(I_Echelle)), CInt(Distance_comparaison * EcranRadar_00.Height / Echelle(I_Echelle)))
 
             Dim point5 As Point = New Point(Math.Sin((Config.POIAngleDetection / 2) / rad2deg) * Distance_comparaison * (EcranRadar_00.Width / 2) / Echelle(I_Echelle) + EcranRadar_00.CentreX, Math.Cos((Config.POIAngleDetection / 2) / rad2deg) * -1 * Distance_comparaison * (EcranRadar_00.Height / 2) / Echelle(I_Echelle) + EcranRadar_00.CentreY)
 
@@ -788,12 +788,12 @@ Public Class POI
         For cpteur = 0 To 3
             ' Rings are twice the area size and centred on the bottom middle, so each shows as a
             ' half-ring of radius 218, 163.5, 109 and 54.5 px.
-            g.DrawEllipse(Crayon, ((EcranRadar_00.X - EcranRadar_00.Width) / 2) + (EcranRadar_00.Width / 4) * cpteur, EcranRadar_00.Y + (EcranRadar_00.Height / 4) * cpteur, EcranRadar_00.Width * 2 - (EcranRadar_00.Width / 2) * cpteur, EcranRadar_00.Height * 2 - (EcranRadar_00.Height / 2) * cpteur)
+            g.DrawEllipse(Crayon, CInt(((EcranRadar_00.X - EcranRadar_00.Width) / 2) + (EcranRadar_00.Width / 4) * cpteur), CInt(EcranRadar_00.Y + (EcranRadar_00.Height / 4) * cpteur), CInt(EcranRadar_00.Width * 2 - (EcranRadar_00.Width / 2) * cpteur), CInt(EcranRadar_00.Height * 2 - (EcranRadar_00.Height / 2) * cpteur))
         Next
 
         ' Rays every 30° from the bottom middle across the upper half.
         For angle As Double = 0 To -Math.PI Step -Math.PI / 6
-            g.DrawLine(Crayon, EcranRadar_00.CentreX, EcranRadar_00.Y2, EcranRadar_00.CentreX + EcranRadar_00.Width * Math.Cos(angle), EcranRadar_00.Y2 + EcranRadar_00.Height * Math.Sin(angle))
+            g.DrawLine(Crayon, EcranRadar_00.CentreX, EcranRadar_00.Y2, CInt(EcranRadar_00.CentreX + EcranRadar_00.Width * Math.Cos(angle)), CInt(EcranRadar_00.Y2 + EcranRadar_00.Height * Math.Sin(angle)))
         Next
 
         If Distance_comparaison > 0 Then
@@ -802,7 +802,7 @@ Public Class POI
             Brosse.Color = Color.Red
             ' At range index 2 a 750.6 m reach gives 750.6 × 109 / 2000 ≈ 41 px, twice the
             ' round-view radius.
-            f.FillEllipse(Brosse, EcranRadar_00.CentreX - Distance_comparaison * (EcranRadar_00.Width / 2) / Echelle2(I_Echelle), EcranRadar_00.Y2 - Distance_comparaison * (EcranRadar_00.Height / 2) / Echelle2(I_Echelle), Distance_comparaison * EcranRadar_00.Width / Echelle2(I_Echelle), Distance_comparaison * EcranRadar_00.Height / Echelle2(I_Echelle))
+            f.FillEllipse(Brosse, CInt(EcranRadar_00.CentreX - Distance_comparaison * (EcranRadar_00.Width / 2) / Echelle2(I_Echelle)), CInt(EcranRadar_00.Y2 - Distance_comparaison * (EcranRadar_00.Height / 2) / Echelle2(I_Echelle)), CInt(Distance_comparaison * EcranRadar_00.Width / Echelle2(I_Echelle)), CInt(Distance_comparaison * EcranRadar_00.Height / Echelle2(I_Echelle)))
 
             Dim point5 As Point = New Point(Math.Sin((Config.POIAngleDetection / 2) / rad2deg) * Distance_comparaison * (EcranRadar_00.Width / 2) / Echelle2(I_Echelle) + EcranRadar_00.CentreX, Math.Cos((Config.POIAngleDetection / 2) / rad2deg) * -1 * Distance_comparaison * (EcranRadar_00.Height / 2) / Echelle2(I_Echelle) + EcranRadar_00.Y2)
 

@@ -2,12 +2,12 @@ Imports System.IO
 
 ''' <summary>
 ''' Holds up to 18 countries read from a settings file, each with a unit system and six dry and six
-''' rain limits. b, Systeme, Limite and LimitePluie expose the country last loaded. TabPays(18) is
+''' rain limits. NomPays, Systeme, Limite and LimitePluie expose the country last loaded. TabPays(18) is
 ''' never filled, so it always ends the name searches below.
 ''' </summary>
 Public Class Pays
 
-    Public b As String
+    Public NomPays As String
     Public Systeme As String
     Public NumeroPays As Integer
     Public Limite(6) As Integer
@@ -213,7 +213,7 @@ Public Class Pays
     ''' </summary>
     Private Sub AlimLimite(ByVal NumPays As Integer)
 
-        b = TabPays(NumPays)
+        NomPays = TabPays(NumPays)
         Systeme = TabSysteme(NumPays)
 
         For i As Integer = 0 To 5

@@ -221,11 +221,75 @@ Public Class Principale
         attrWhite.SetColorKey(lowerColorWhite, upperColorWhite)
         attrBlack.SetColorKey(lowerColorBlack, upperColorBlack)
 
-        Dim Docs As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
+        Dim Docs As String = System.Reflection.Assembly.GetExecutingAssembly().Location
         fullAppPath = Path.GetDirectoryName(Docs)
 
         AddHandler MyBase.Load, AddressOf Principale_Load
         AddHandler MenuConfiguration.Click, AddressOf MenuConfiguration_Click
+    End Sub
+
+    ''' <summary>
+    ''' The settings come first, since the country file fills the country boxes of the
+    ''' configuration.
+    ''' </summary>
+    Private Sub Principale_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Configuration = New Configuration
+        Configuration.Initialisation()
+        ListePays.Initialisation(fullAppPath & "\Pays.ini", Configuration)
+        ChoixLimite = New ChoixLimite
+        ChoixLimite.SetPays(ListePays)
+        ChoixLimite.Initialisation()
+        Statistiques = New Statistiques(Stats, Configuration)
+        IsStatsActive = Configuration.StatsActive
+        IsPOIActif = Configuration.POIActif
+        If IsPOIActif Then
+            POI = New POI
+            POI.Initialisation(GPS, Configuration)
+            ChargePOI()
+        End If
+        Ecran = New Bitmap(240, 320)
+        MiseEnCacheImageFond()
+        GPS.RAZ(True)
+        PleinEcran = Configuration.PleinEcran
+        InitEcran()
+        MajEtControle.Enabled = True
+        TimerStatistiques.Enabled = True
+        If Configuration.AutoCnx Then ConnexionAuGPS()
+    End Sub
+
+    ''' <summary>
+    ''' Loads the camera file on its own thread; POI stays in state 1 meanwhile.
+    ''' </summary>
+    Private Sub ChargePOI()
+        POI_OK = False
+        POI_thread = New Thread(AddressOf POI.ChargementPOI)
+        POI_thread.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Applies what this form keeps of the settings once the dialog is closed.
+    ''' </summary>
+    Private Sub MenuConfiguration_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim FichierPOI As String = Configuration.POIXML
+        Configuration.ShowDialog()
+        IsStatsActive = Configuration.StatsActive
+        If Configuration.POIActif And Not IsPOIActif Then
+            POI = New POI
+            POI.Initialisation(GPS, Configuration)
+            ChargePOI()
+        ElseIf Configuration.POIActif And FichierPOI <> Configuration.POIXML Then
+            ChargePOI()
+        End If
+        IsPOIActif = Configuration.POIActif
+        If Configuration.ModeTrace Then
+            InitTrace()
+        Else
+            Trace = False
+        End If
+        TextTrace.Visible = Configuration.ModeTrace
+        ButtonLog.Visible = Configuration.ModeTrace
+        MiseEnCacheImageFond()
+        DessineToutEcran()
     End Sub
 
     Private Sub Principale_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
@@ -1593,10 +1657,10 @@ Public Class Principale
                     ' Bar height is Signal × Height / 50, which is 1 px per SNR unit for the 50 px
                     ' graph, so an SNR of 40 gives a 38 px bar after the 2 px border. Green marks
                     ' a satellite used in the fix, red one only in view.
-                    e.FillRectangle(Brosse, GraphSatsInfo.X + 6 + i * 16, GraphSatsInfo.Y + 1 + (GraphSatsInfo.Height - Signal * (GraphSatsInfo.Height / 50)), 10, Signal * (GraphSatsInfo.Height / 50) - 2)
+                    e.FillRectangle(Brosse, GraphSatsInfo.X + 6 + i * 16, CInt(GraphSatsInfo.Y + 1 + (GraphSatsInfo.Height - Signal * (GraphSatsInfo.Height / 50))), 10, CInt(Signal * (GraphSatsInfo.Height / 50) - 2))
                 Else
                     Brosse.Color = Color.Red
-                    e.FillRectangle(Brosse, GraphSatsInfo.X + 6 + i * 16, GraphSatsInfo.Y + 1 + (GraphSatsInfo.Height - Signal * (GraphSatsInfo.Height / 50)), 10, Signal * (GraphSatsInfo.Height / 50) - 2)
+                    e.FillRectangle(Brosse, GraphSatsInfo.X + 6 + i * 16, CInt(GraphSatsInfo.Y + 1 + (GraphSatsInfo.Height - Signal * (GraphSatsInfo.Height / 50))), 10, CInt(Signal * (GraphSatsInfo.Height / 50) - 2))
                 End If
 
                 ' Each identifier is drawn twice: black offset by one pixel as a shadow, then

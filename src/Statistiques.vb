@@ -187,7 +187,7 @@ Public Class Statistiques
         End Select
 
         a = Assembly.GetExecutingAssembly()
-        Dim assemblyName As String = Assembly.GetExecutingAssembly.GetName.CodeBase
+        Dim assemblyName As String = Assembly.GetExecutingAssembly.Location
         fullAppPath = Path.GetDirectoryName(assemblyName)
 
         ' Ecran and CacheEcran must keep the same 240 by 300 size, since each is copied onto
