@@ -119,6 +119,6 @@ Partial Public Class Configuration
     ''' Because it is declared Ansi, szSound is marshalled as an ANSI string. The flags argument
     ''' decides how szSound is interpreted. A zero return means the sound was not played.
     ''' </summary>
-    Private Declare Ansi Function WCE_PlaySound Lib "CoreDll.dll" Alias "PlaySound" (ByRef szSound As String, ByVal hMod As IntPtr, ByVal flags As Integer) As Integer
+    Private Declare Ansi Function WCE_PlaySound Lib "CoreDll.dll" Alias "PlaySound" (ByVal szSound As String, ByVal hMod As IntPtr, ByVal flags As Integer) As Integer
 
 End Class

@@ -325,9 +325,9 @@ Public Class NMEA
                 Exit For
             End If
         Next i
-        ' Clears slots from total + 1 up to 12, so satellites left over from a longer list
-        ' disappear.
-        For j As Integer = Int(Trame(3)) + 1 To 12
+        ' Clears slots from total up to 12, the slots past the satellites in view, so satellites
+        ' left over from a longer list disappear.
+        For j As Integer = Int(Trame(3)) To 12
             Me.SatInView(j) = ""
             Me.SatSNR(j) = 0
         Next
