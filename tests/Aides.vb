@@ -49,6 +49,20 @@ Public Module Aides
     End Function
 
     ''' <summary>
+    ''' Closes the window after stopping the timers of the window and of its screens, which its
+    ''' disposal leaves running.
+    ''' </summary>
+    Public Sub Ferme(ByVal Fenetre As Principale)
+        For Each Objet As Object In {Fenetre, Partie(Of Form)(Fenetre, "POI"), Partie(Of Form)(Fenetre, "Statistiques")}
+            If Objet Is Nothing Then Continue For
+            For Each Propriete As Reflection.PropertyInfo In Objet.GetType().GetProperties(Membres).Where(Function(p) p.PropertyType Is GetType(Timer))
+                CType(Propriete.GetValue(Objet), Timer).Stop()
+            Next
+        Next
+        Fenetre.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' A field or a WithEvents control of a part of the program.
     ''' </summary>
     Public Function Partie(Of T)(ByVal Objet As Object, ByVal Nom As String) As T
@@ -148,7 +162,7 @@ End Module
 
 ''' <summary>
 ''' The GPS at the other end of the serial port: a named pipe that COM3 points at, opened by a tap
-''' on the GPS icon of a window configured on COM3.
+''' on the GPS icon, wherever the screen mode puts it, of a window configured on COM3.
 ''' </summary>
 Public Class Recepteur
     Implements IDisposable
@@ -159,8 +173,10 @@ Public Class Recepteur
         Dim Chemin As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
         Process.Start("mkfifo", Chemin).WaitForExit()
         Environment.SetEnvironmentVariable("COM3", Chemin)
-        Dim Ouverture = Threading.Tasks.Task.Run(Function() New FileStream(Chemin, FileMode.Open, FileAccess.Write))
-        Tape(Fenetre, 27, 244)
+        Dim Ouverture = Threading.Tasks.Task.Run(Function() New FileStream(Chemin, FileMode.Open, FileAccess.Write, FileShare.ReadWrite))
+        Dim Icone As ImageInfo = Partie(Of ImageInfo)(Fenetre, "ConnexionGPSInfo")
+        Tape(Fenetre, Icone.CentreX, Icone.CentreY)
+        If Not Ouverture.Wait(5000) Then Throw New TimeoutException("COM3 n'a pas été ouvert")
         Ecrivain = Ouverture.Result
     End Sub
 

@@ -15,7 +15,7 @@ Public Class Demarrage
         Assert.Equal("Pas de synchro", Partie(Of NMEA)(Fenetre, "GPS").Status)
         Assert.True(Partie(Of Timer)(Fenetre, "MajEtControle").Enabled)
         Assert.Equal(Color.FromArgb(40, 40, 40).ToArgb(), Fond(Fenetre).ToArgb())
-        Fenetre.Dispose()
+        Ferme(Fenetre)
     End Sub
 
 End Class
