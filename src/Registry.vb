@@ -5,10 +5,9 @@
 ''' </summary>
 Public Class Registry
 
-    Public Shared Function CreateKey(ByVal Cle As String) As Integer
+    Public Shared Sub CreateKey(ByVal Cle As String)
         Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\" & Cle).Close()
-        Return 0
-    End Function
+    End Sub
 
     Public Shared Function GetDWORDValue(ByVal Cle As String, ByVal Nom As String, ByRef Valeur As Integer) As Integer
         Dim Lu As Object = LitValeur(Cle, Nom)
@@ -24,15 +23,13 @@ Public Class Registry
         Return 0
     End Function
 
-    Public Shared Function CreateValueDWORD(ByVal Cle As String, ByVal Nom As String, ByVal Valeur As Integer) As Integer
+    Public Shared Sub CreateValueDWORD(ByVal Cle As String, ByVal Nom As String, ByVal Valeur As Integer)
         EcritValeur(Cle, Nom, Valeur, Microsoft.Win32.RegistryValueKind.DWord)
-        Return 0
-    End Function
+    End Sub
 
-    Public Shared Function CreateValueString(ByVal Cle As String, ByVal Nom As String, ByVal Valeur As String) As Integer
+    Public Shared Sub CreateValueString(ByVal Cle As String, ByVal Nom As String, ByVal Valeur As String)
         EcritValeur(Cle, Nom, Valeur, Microsoft.Win32.RegistryValueKind.String)
-        Return 0
-    End Function
+    End Sub
 
     Private Shared Function LitValeur(ByVal Cle As String, ByVal Nom As String) As Object
         Using Sous As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\" & Cle)
