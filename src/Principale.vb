@@ -242,11 +242,7 @@ Public Class Principale
         Statistiques = New Statistiques(Stats, Configuration)
         IsStatsActive = Configuration.StatsActive
         IsPOIActif = Configuration.POIActif
-        If IsPOIActif Then
-            POI = New POI
-            POI.Initialisation(GPS, Configuration)
-            ChargePOI()
-        End If
+        If IsPOIActif Then ChargePOI()
         Ecran = New Bitmap(240, 320)
         MiseEnCacheImageFond()
         GPS.RAZ(True)
@@ -258,9 +254,11 @@ Public Class Principale
     End Sub
 
     ''' <summary>
-    ''' Loads the camera file on its own thread; POI stays in state 1 meanwhile.
+    ''' A new POI loads the camera file on its own thread; it stays in state 1 meanwhile.
     ''' </summary>
     Private Sub ChargePOI()
+        POI = New POI
+        POI.Initialisation(GPS, Configuration)
         POI_OK = False
         POI_thread = New Thread(AddressOf POI.ChargementPOI)
         POI_thread.Start()
@@ -273,13 +271,7 @@ Public Class Principale
         Dim FichierPOI As String = Configuration.POIXML
         Configuration.ShowDialog()
         IsStatsActive = Configuration.StatsActive
-        If Configuration.POIActif And Not IsPOIActif Then
-            POI = New POI
-            POI.Initialisation(GPS, Configuration)
-            ChargePOI()
-        ElseIf Configuration.POIActif And FichierPOI <> Configuration.POIXML Then
-            ChargePOI()
-        End If
+        If Configuration.POIActif And (Not IsPOIActif Or FichierPOI <> Configuration.POIXML) Then ChargePOI()
         IsPOIActif = Configuration.POIActif
         If Configuration.ModeTrace Then
             InitTrace()

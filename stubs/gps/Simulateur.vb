@@ -51,7 +51,6 @@ Public Class Simulateur
     Public Shared Function Phrases(ByVal Heure As DateTime, ByVal Latitude As Double, ByVal Longitude As Double, ByVal Vitesse As Double, ByVal Cap As Double, ByVal SansFix As Boolean) As String
         Dim Texte As New StringBuilder
         Dim Temps As String = Heure.ToString("HHmmss.00", Point)
-        Dim Utilises As Integer = If(SansFix, 0, 8)
         If SansFix Then
             Texte.Append(Phrase("GPGGA," & Temps & ",,,,,0,00,,,M,,M,,"))
             Texte.Append(Phrase("GPRMC," & Temps & ",V,,,,,,," & Heure.ToString("ddMMyy", Point) & ",,,N"))
@@ -62,7 +61,7 @@ Public Class Simulateur
             Texte.Append(Phrase("GPRMC," & Temps & ",A," & Position & "," & (Vitesse / 1.852).ToString("0.0", Point) & "," & Cap.ToString("0.0", Point) & "," & Heure.ToString("ddMMyy", Point) & ",,,A"))
             Dim Ids As New StringBuilder
             For i As Integer = 0 To 11
-                Ids.Append(If(i < Utilises, Satellites(i, 0).ToString("00"), "") & ",")
+                Ids.Append(If(i < 8, Satellites(i, 0).ToString("00"), "") & ",")
             Next
             Texte.Append(Phrase("GPGSA,A,3," & Ids.ToString() & "1.6,0.9,1.3"))
         End If
