@@ -19,6 +19,7 @@ Partial Public Class POI
         Me.MajEcran.Interval = 1000
         Me.RafraichirCarre.Enabled = True
         Me.RafraichirCarre.Interval = 200000
+        Me.ClientSize = New System.Drawing.Size(240, 320)
         Me.Text = "VitesseLimite"
     End Sub
 

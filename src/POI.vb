@@ -1154,8 +1154,8 @@ Public Class POI
             RadarLon_tmp = CType(r(col_lon), Double)
             Dim nomRadar As String = CType(r(col_nom), String)
             RadarNom_tmp = nomRadar.Split("-")(0)
-            ' The limit is the first three characters after the first "-"; a shorter or
-            ' non-numeric part throws and sets 0.
+            ' The limit is the first three characters after the first "-"; no such part, or a
+            ' shorter or non-numeric one, sets 0.
             If nomRadar.Split("-").Length > 1 Then
                 Try
                     RadarLimite_tmp = CType(nomRadar.Split("-")(1).Substring(0, 3), Int32)
@@ -1163,6 +1163,8 @@ Public Class POI
                 Catch exp As Exception
                     RadarLimite_tmp = 0
                 End Try
+            Else
+                RadarLimite_tmp = 0
             End If
 
             ' Needs a name of at least two characters.

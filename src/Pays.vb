@@ -242,6 +242,7 @@ Public Class Pays
     Private Sub InitDefaut()
 
         Me.TabPays(0) = "France"
+        Me.TabSysteme(0) = "METRIQUE"
         Me.TabLimite(0, 0) = 30
         Me.TabLimite(0, 1) = 50
         Me.TabLimite(0, 2) = 70

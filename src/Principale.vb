@@ -709,9 +709,9 @@ Public Class Principale
                 ' s.
                 If Not ExcesVitesse Then
                     If Not RappelDepassement.Enabled Then
-                        Stats.Depassement(1, Vitesse_double - ChoixLimite.Limite - Soustrait, ListePays.Systeme)
+                        Stats.Depassement(1, Vitesse_double - (ChoixLimite.Limite - Soustrait), ListePays.Systeme)
                     Else
-                        Stats.Depassement(0, Vitesse_double - ChoixLimite.Limite - Soustrait, ListePays.Systeme)
+                        Stats.Depassement(0, Vitesse_double - (ChoixLimite.Limite - Soustrait), ListePays.Systeme)
                     End If
                     JouerSon_async(Configuration.SonExces)
                     ExcesVitesse = True
@@ -725,14 +725,14 @@ Public Class Principale
                 ' coming from green, and the reminder is reset to every 60 s. Staying in orange
                 ' only adds to the current episode (first argument 0).
                 If Not DepassementVitesse Or ExcesVitesse Then
-                    Stats.Depassement(1, Vitesse_double - ChoixLimite.Limite - Soustrait, ListePays.Systeme)
+                    Stats.Depassement(1, Vitesse_double - (ChoixLimite.Limite - Soustrait), ListePays.Systeme)
                     If Not ExcesVitesse Then JouerSon_async(Configuration.SonAlerte)
                     ExcesVitesse = False
                     DepassementVitesse = True
                     RappelDepassement.Interval = 60000
                     RappelDepassement.Enabled = True
                 Else
-                    Stats.Depassement(0, Vitesse_double - ChoixLimite.Limite - Soustrait, ListePays.Systeme)
+                    Stats.Depassement(0, Vitesse_double - (ChoixLimite.Limite - Soustrait), ListePays.Systeme)
                 End If
                 TabCouleur(IndiceTabVitesse) = System.Drawing.Color.Orange
             End If

@@ -20,6 +20,7 @@ Partial Class Statistiques
         '
         'Statistiques
         '
+        Me.ClientSize = New System.Drawing.Size(240, 300)
         Me.Text = "VitesseLimite"
 
     End Sub

@@ -53,6 +53,8 @@ Public Class Stats
 
         VitesseMax_kmh = 0
         VitesseMax_mph = 0
+        VitesseMin_kmh = 0
+        VitesseMin_mph = 0
         VitesseMaxDateHeure = Nothing
         Vitesse_prec = 0
 
@@ -76,6 +78,7 @@ Public Class Stats
 
         NbDepassements = 0
         DepassementMax_kmh = 0
+        DepassementMax_mph = 0
 
         Latitude_prec = 0
         Longitude_prec = 0

@@ -65,6 +65,9 @@ Public Class Alertes
         Assert.Equal(Normal, Bande(Fenetre, 75))
         Assert.Equal(Orange, Bande(Fenetre, 76))
         Assert.Equal(Rouge, Bande(Fenetre, 81))
+        Bande(Fenetre, 75)
+        Bande(Fenetre, 100)
+        Assert.Equal(20.0, Partie(Of Stats)(Fenetre, "Stats").DepassementMax_kmh)
         Tape(Fenetre, 170, 45)
 
         ' Miles: red comes 3.11 mph past the threshold, so 50 mph at 55 and 5 of anticipation

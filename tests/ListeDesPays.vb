@@ -28,6 +28,7 @@ Public Class ListeDesPays
         Liste = New Pays
         Liste.Initialisation(Path.Combine(Dossier, "Absent.ini"), Conf)
         Assert.Equal("France", Liste.NomPays)
+        Assert.Equal("METRIQUE", Liste.Systeme)
         Assert.Equal("France", Partie(Of Label)(Conf, "LabelPays0").Text)
         Assert.Equal({30, 50, 70, 90, 110, 130}, Liste.Limite.Take(6))
         Assert.Equal("80", Liste.GetLimitePluie("90"))

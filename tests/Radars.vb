@@ -55,6 +55,7 @@ Public Class Radars
         Assert.Equal("RM3", Vu(180))
         Assert.Equal("RM", Radar.RadarType)
         Assert.Equal("AU4", Vu(44))
+        Assert.Equal(0, Radar.RadarLimite)
         Assert.Equal("", Vu(90))
 
         Assert.Equal("RF2", Vu(0))

@@ -51,6 +51,7 @@ Public Class Trajet
         Dim Rapport As String = File.ReadAllText(Path.Combine(Dossier, "VL_stats_1.txt"))
         Assert.Contains("Dépassements (km/h)" & Environment.NewLine & "---------------------------" & Environment.NewLine & "Nombre : 1" & Environment.NewLine & "Max : +12.0", Rapport)
         Assert.Equal(0, Releves.NbDepassements)
+        Assert.Equal(0, Releves.DepassementMax_mph)
         Ferme(Fenetre)
     End Sub
 
