@@ -97,7 +97,7 @@ Partial Public Class Configuration
             "Grau", "Gelb", "Orange", "Schwarz",
             "Rot", "Grün", "Violett", "", "",
             "Stats", "Statistik", "Statistik aktivieren", "automatisch starten",
-            "Speichern unter", "km, km/h und Meter", "Meilen, mph und Fuß",
+            "Anzeigen in", "km, km/h und Meter", "Meilen, mph und Fuß",
             "", "", "", "", "", "",
             "OVI", "OVI", "OVIs aktivieren", "Begrenzung automatisch anpassen",
             "Erkennungswinkel", "OVI Datenbank (XML)", "Suchen",

@@ -9,9 +9,9 @@ Partial Public Class Configuration
     ' évènement bouton de sélection du son Depassement
     Private Sub ButtonSonDepassement_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles ButtonSonDepassement.Click
         ' Affichage du dialogue de choix du fichier son
-        OuvrirFichierSon.ShowDialog()
-        ' An empty FileName leaves the current path unchanged.
-        If Not OuvrirFichierSon.FileName = "" Then
+        ' Cancelling, or an empty FileName, leaves the current path unchanged; the dialog is shared
+        ' by the three sound buttons, so its FileName may hold another button's last choice.
+        If OuvrirFichierSon.ShowDialog() = DialogResult.OK AndAlso Not OuvrirFichierSon.FileName = "" Then
             ' On met le chemin du fichier choisi dans la textbox
             TextBoxAlerteDep.Text = OuvrirFichierSon.FileName
         End If
@@ -20,8 +20,7 @@ Partial Public Class Configuration
     ' évènement bouton de sélection du son Excès
     Private Sub ButtonSonExces_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles ButtonSonExces.Click
         ' Affichage du dialogue de choix du fichier son
-        OuvrirFichierSon.ShowDialog()
-        If Not OuvrirFichierSon.FileName = "" Then
+        If OuvrirFichierSon.ShowDialog() = DialogResult.OK AndAlso Not OuvrirFichierSon.FileName = "" Then
             ' On met le chemin du fichier choisi dans la textbox
             TextBoxAlerteExces.Text = OuvrirFichierSon.FileName
         End If
@@ -30,8 +29,7 @@ Partial Public Class Configuration
     ' évènement bouton de sélection du son PertePos
     Private Sub ButtonPertePos_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles ButtonPertePos.Click
         ' Affichage du dialogue de choix du fichier son
-        OuvrirFichierSon.ShowDialog()
-        If Not OuvrirFichierSon.FileName = "" Then
+        If OuvrirFichierSon.ShowDialog() = DialogResult.OK AndAlso Not OuvrirFichierSon.FileName = "" Then
             ' On met le chemin du fichier choisi dans la textbox
             TextBoxPertePos.Text = OuvrirFichierSon.FileName
         End If

@@ -116,9 +116,9 @@ Partial Public Class Configuration
 
     ''' <summary>
     ''' This declaration calls the PlaySound export of CoreDll.dll, the Windows CE system library.
-    ''' Because it is declared Ansi, szSound is marshalled as an ANSI string. The flags argument
-    ''' decides how szSound is interpreted. A zero return means the sound was not played.
+    ''' That export takes Unicode only, so szSound is marshalled as a Unicode string. The flags
+    ''' argument decides how szSound is interpreted. A zero return means the sound was not played.
     ''' </summary>
-    Private Declare Ansi Function WCE_PlaySound Lib "CoreDll.dll" Alias "PlaySound" (ByVal szSound As String, ByVal hMod As IntPtr, ByVal flags As Integer) As Integer
+    Private Declare Unicode Function WCE_PlaySound Lib "CoreDll.dll" Alias "PlaySound" (ByVal szSound As String, ByVal hMod As IntPtr, ByVal flags As Integer) As Integer
 
 End Class

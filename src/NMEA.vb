@@ -70,7 +70,8 @@ Public Class NMEA
 #Region "Méthodes publiques"
 
     ''' <summary>
-    ''' GetChar is one-based, so the first test looks at the first character.
+    ''' GetChar is one-based, so the first test looks at the first character; an empty line is
+    ''' refused before it.
     ''' </summary>
     Public Function AlimNMEA(ByVal Buffer As String) As Integer
         ' -------------------------------------------------------------
@@ -82,7 +83,7 @@ Public Class NMEA
         Dim Tab() As String = Nothing
 
         ' Contrôle si la trame est une trame NMEA
-        If GetChar(Buffer, 1) <> "$" Then Return 0
+        If Buffer = "" OrElse GetChar(Buffer, 1) <> "$" Then Return 0
 
         ' Contrôle du CheckSum
         If Not (ControleChecksum(Buffer)) Then Return 0
@@ -310,8 +311,8 @@ Public Class NMEA
         For i As Integer = 4 To 16 Step 4
             Dim j As Integer = i / 4
             ' Stops once the slot count passes the total, so the last message may hold fewer than
-            ' four blocks.
-            If (Int(Trame(2)) - 1) * 4 + j <= Int(Trame(3)) Then
+            ' four blocks, or passes the 13 slots, so satellites past the 13th are not kept.
+            If (Int(Trame(2)) - 1) * 4 + j <= Math.Min(Int(Trame(3)), 13) Then
                 If Trame(i + 3) <> "00" And Trame(i + 3) <> "" Then
                     ' The slot is (message - 1) * 4 + block - 1, so message 2, third block gives
                     ' slot 6. A satellite with SNR "00" or empty is stored as an empty slot.

@@ -1106,11 +1106,13 @@ Public Class POI
         End Try
 
         Try
-            Dim fichier As New System.IO.FileStream(NomFicXML, IO.FileMode.Open)
-            Dim monstream As New System.Xml.XmlTextReader(fichier)
-            POIds.ReadXml(monstream)
-            monstream.Close()
-            fichier.Close()
+            ' Using closes the file even when reading it fails.
+            Using fichier As New System.IO.FileStream(NomFicXML, IO.FileMode.Open)
+                Dim monstream As New System.Xml.XmlTextReader(fichier)
+                POIds.ReadXml(monstream)
+                monstream.Close()
+                fichier.Close()
+            End Using
         Catch exp As Exception
             Etat = 0
             Me.Ecrire_Log(Textes(1) & " " & NomFicXML & " " & exp.ToString)

@@ -42,7 +42,7 @@ Public Class Pays
 
                 ' Lines before the first "[" header are skipped. A rejected group does not advance
                 ' Num_Pays, so the next group reuses its slot.
-                If Ligne.Substring(0, 1) = "[" Then
+                If Ligne.StartsWith("[") Then
                     ' Groupe à traiter (Pays)
 
                     If TraiteGroupe(Num_Pays) Then
@@ -63,8 +63,9 @@ Public Class Pays
             AlimLimite(0)
 
         Catch ex As Exception
-            ' Any exception while reading falls back to a single built-in France entry, and
-            ' Conf.CochePays is then not called.
+            ' Any exception while reading closes the file and falls back to a single built-in
+            ' France entry, and Conf.CochePays is then not called.
+            If StreamReader IsNot Nothing Then StreamReader.Close()
             InitDefaut()
             Exit Sub
         End Try
@@ -136,7 +137,7 @@ Public Class Pays
                 Exit Do
             End If
             NumPays += 1
-        Loop While NumPays <= 17
+        Loop While NumPays <= 18
 
         ' Recherche du prochain pays coché
         While Not (Conf.IsPaysChecked(NumPays))
@@ -184,7 +185,7 @@ Public Class Pays
                 Exit Do
             End If
             NumPays += 1
-        Loop While NumPays <= 17
+        Loop While NumPays <= 18
 
         ' Recherche du précédent pays coché
         While Not (Conf.IsPaysChecked(NumPays))
@@ -257,6 +258,7 @@ Public Class Pays
         Me.TabLimitePluie(0, 4) = 100
         Me.TabLimitePluie(0, 5) = 110
 
+        MaxPays = 1
         AlimLimite(0)
         Conf.AjoutePays(0, TabPays(0))
 
@@ -269,7 +271,7 @@ Public Class Pays
     Private Function TraiteGroupe(ByVal NumPays As Integer) As Boolean
 
         Dim Tab() As String = Ligne.Split("]")
-        If Tab(0).Length = 0 Or Ligne.Substring(Tab(0).Length, 1) <> "]" Then
+        If Tab(0).Length = 0 Or Mid(Ligne, Tab(0).Length + 1, 1) <> "]" Then
             Ligne = StreamReader.ReadLine
             Return False
         End If
@@ -277,8 +279,8 @@ Public Class Pays
         Ligne = StreamReader.ReadLine
         ' The optional line after the header, such as "Systeme=US", selects US units from
         ' characters 8 and 9. Any other value, or no such line, means METRIQUE.
-        If Ligne.Substring(0, 7) = "Systeme" Then
-            If Ligne.Substring(8, 2) = "US" Then
+        If Left(Ligne, 7) = "Systeme" Then
+            If Mid(Ligne, 9, 2) = "US" Then
                 Me.TabSysteme(NumPays) = "US"
             Else
                 Me.TabSysteme(NumPays) = "METRIQUE"
@@ -316,18 +318,18 @@ Public Class Pays
 
         While Not (Ligne Is Nothing)
 
-            If Ligne.Substring(0, 1) = "[" Then Exit While
+            If Ligne.StartsWith("[") Then Exit While
             ' Fin du groupe (pays) en cours de traitement
 
             ' Traitement de chaque ligne
             Tab = Ligne.Split("=")
-            If Tab(0) = "" Or Tab(1) = "" Then Exit While
+            If Tab.Length < 2 OrElse Tab(0) = "" OrElse Tab(1) = "" Then Exit While
 
             ' Lecture des limites
             If Tab(0) <> "Limite" & (NumLimite + 1).ToString Then Exit While
 
             TabLimite = Tab(1).Split(",")
-            If TabLimite(0) = "" Or TabLimite(1) = "" Then Exit While
+            If TabLimite.Length < 2 OrElse TabLimite(0) = "" OrElse TabLimite(1) = "" Then Exit While
             If Not ControleParametres(TabLimite(0)) Then Exit While
             If Not ControleParametres(TabLimite(1)) Then Exit While
 

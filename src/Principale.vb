@@ -617,7 +617,7 @@ Public Class Principale
             ClignoteVitesse = False
             ' Runs once per program run: PremiereSynchro is never set back to True in this class,
             ' so reconnecting does not repeat the POI area lookup or the automatic stats start.
-            If PremiereSynchro And GPS.Longitude_num <> 0 And GPS.Longitude_num <> 0 Then
+            If PremiereSynchro And GPS.Latitude_num <> 0 And GPS.Longitude_num <> 0 Then
                 If IsPOIActif Then
                     If POI.Etat > 1 Then
                         POI.DetermineCarre(GPS.Latitude_num, GPS.Longitude_num)
@@ -1194,7 +1194,7 @@ Public Class Principale
             e.Dispose()
             e = Me.CreateGraphics
             ' rect holds the statistics icon area set above.
-            e.DrawImage(Ecran, SonInfo.X, SonInfo.Y, rect, System.Drawing.GraphicsUnit.Pixel)
+            e.DrawImage(Ecran, StatsInfo.X, StatsInfo.Y, rect, System.Drawing.GraphicsUnit.Pixel)
 
             e.Dispose()
         End If
@@ -1631,6 +1631,7 @@ Public Class Principale
         rect.Width = GraphSatsInfo.Width - 2
         rect.Height = GraphSatsInfo.Height - 2
         e.DrawImage(Image, rect, 0, 0, Image.Width, Image.Height, System.Drawing.GraphicsUnit.Pixel, attrWhite)
+        Image.Dispose()
 
         Dim Fix As Boolean
         Dim Identifiant As String
@@ -1697,6 +1698,7 @@ Public Class Principale
         rect.Width = BatterieInfo.Width
         rect.Height = BatterieInfo.Height
         e.DrawImage(Image, rect, 0, 0, Image.Width, Image.Height, System.Drawing.GraphicsUnit.Pixel, attr)
+        Image.Dispose()
 
         ' On mains power (_acsource = 1) the first bar is always blue, whatever the level.
         ' Otherwise it is green above 50 %, red below 30 %, and orange in between.
@@ -1735,6 +1737,7 @@ Public Class Principale
         rect.Width = BatterieInfo2.Width
         rect.Height = BatterieInfo2.Height
         e.DrawImage(Image, rect, 0, 0, Image.Width, Image.Height, System.Drawing.GraphicsUnit.Pixel, attr)
+        Image.Dispose()
 
         If _batteryflag > 50 Then
             Brosse.Color = Color.LightGreen
@@ -1769,12 +1772,14 @@ Public Class Principale
         ' The car moves from left to right as the radar gets closer. With RadarDistance 0 its
         ' right edge sits at x = 220. With RadarDistance equal to GPS.Vitesse × 8.34, the car's
         ' right edge is at x = 0, just off the left side. For example, at Vitesse 100, a distance
-        ' of 417 puts it halfway: x = 110 - Image.Width.
-        rect.X = CInt(((100 - (POI.RadarDistance * 100) / (GPS.Vitesse * 8.34)) * 220 / 100) - Image.Width)
+        ' of 417 puts it halfway: x = 110 - Image.Width. The speed counts as at least 1 km/h, so
+        ' when stopped, or when the fix is lost, the car stays off the left side.
+        rect.X = CInt(((100 - (POI.RadarDistance * 100) / (Math.Max(GPS.Vitesse, 1) * 8.34)) * 220 / 100) - Image.Width)
         rect.Y = VehiculeInfo.Y
         rect.Width = Image.Width
         rect.Height = Image.Height
         e.DrawImage(Image, rect, 0, 0, Image.Width, Image.Height, System.Drawing.GraphicsUnit.Pixel, attrWhite)
+        Image.Dispose()
 
         Image = New Bitmap(a.GetManifestResourceStream("VitesseLimite.radar.png"))
         rect.X = RadarInfo.X
@@ -1782,6 +1787,7 @@ Public Class Principale
         rect.Width = RadarInfo.Width
         rect.Height = RadarInfo.Height
         e.DrawImage(Image, rect, 0, 0, Image.Width, Image.Height, System.Drawing.GraphicsUnit.Pixel, attrWhite)
+        Image.Dispose()
     End Sub
 
 #End Region
@@ -1834,15 +1840,16 @@ Public Class Principale
         Dim LongitudeSigneImperatif As Double
 
 
-        ' The text block gets signed degrees: south and west become negative. For example, 33.5
-        ' with "S" is written as "-33.50000° S".
+        ' The text block and the waypoint get signed degrees: south and west become negative,
+        ' whether or not the position comes signed. For example, 33.5 with "S" is written as
+        ' "-33.50000° S".
         If _latitudeHemisphere = "S" Then
-            LatitudeSigneImperatif = _latitude * -1
+            LatitudeSigneImperatif = -Math.Abs(_latitude)
         Else
             LatitudeSigneImperatif = _latitude
         End If
         If _longitudeHemisphere = "W" Then
-            LongitudeSigneImperatif = _longitude * -1
+            LongitudeSigneImperatif = -Math.Abs(_longitude)
         Else
             LongitudeSigneImperatif = _longitude
         End If
@@ -1850,18 +1857,19 @@ Public Class Principale
         ' Appends to Positions.txt. A write error is shown to the user instead of stopping the
         ' application, and the confirmation sound plays only after a successful close.
         Try
-            Dim fs As New StreamWriter(FichierWayPoint, True, System.Text.Encoding.Default)
-            fs.WriteLine("+---------------------+")
-            fs.WriteLine("| " & DateJour & " |")
-            fs.WriteLine("+---------------------+")
-            fs.WriteLine(Textes(8) & " : " & LatitudeSigneImperatif.ToString("##0.00000", FormatNombre) & "° " & _latitudeHemisphere)
-            fs.WriteLine(Textes(9) & " : " & LongitudeSigneImperatif.ToString("##0.00000", FormatNombre) & "° " & _longitudeHemisphere)
-            fs.WriteLine(Textes(20) & " : " & _cap.ToString("##0", FormatNombre) & "°")
-            fs.WriteLine(Textes(21) & " : " & _vitesse.ToString("##0", FormatNombre) & _unite)
-            ' Writes the position as a waypoint element named with the date and heading.
-            fs.WriteLine("<wpt lat=" & Chr(34) & _latitude.ToString("##0.00000", FormatNombre) & Chr(34) & " lon=" & Chr(34) & _longitude.ToString("##0.00000", FormatNombre) & Chr(34) & "> <name>" & DateJour & " " & _cap.ToString("##0", FormatNombre) & "</name>" & " </wpt>")
-            fs.WriteLine("")
-            fs.Close()
+            Using fs As New StreamWriter(FichierWayPoint, True, System.Text.Encoding.Default)
+                fs.WriteLine("+---------------------+")
+                fs.WriteLine("| " & DateJour & " |")
+                fs.WriteLine("+---------------------+")
+                fs.WriteLine(Textes(8) & " : " & LatitudeSigneImperatif.ToString("##0.00000", FormatNombre) & "° " & _latitudeHemisphere)
+                fs.WriteLine(Textes(9) & " : " & LongitudeSigneImperatif.ToString("##0.00000", FormatNombre) & "° " & _longitudeHemisphere)
+                fs.WriteLine(Textes(20) & " : " & _cap.ToString("##0", FormatNombre) & "°")
+                fs.WriteLine(Textes(21) & " : " & _vitesse.ToString("##0", FormatNombre) & _unite)
+                ' Writes the position as a waypoint element named with the date and heading.
+                fs.WriteLine("<wpt lat=" & Chr(34) & LatitudeSigneImperatif.ToString("##0.00000", FormatNombre) & Chr(34) & " lon=" & Chr(34) & LongitudeSigneImperatif.ToString("##0.00000", FormatNombre) & Chr(34) & "> <name>" & DateJour & " " & _cap.ToString("##0", FormatNombre) & "</name>" & " </wpt>")
+                fs.WriteLine("")
+                fs.Close()
+            End Using
             JouerSon_async("\windows\notify.wav")
         Catch ex As Exception
             MessageBox.Show(ex.Message)

@@ -91,7 +91,7 @@ Public Class Statistiques
     Dim LabelAltitudeMin As New ImageInfo(130, Cadre4Info.Y + Lig1, 0, 0)
     Dim LabelDeniveleTotal As New ImageInfo(Lig1, Cadre4Info.Y + Lig2, 0, 0)
     Dim LabelDeniveleAbsolu As New ImageInfo(130, Cadre4Info.Y + Lig2, 0, 0)
-    Dim LabelDepassement As New ImageInfo(130, Cadre5Info.Y - 1, 0, 0)
+    Dim LabelDepassement As New ImageInfo(Col2, Cadre5Info.Y - 1, 0, 0)
     Dim LabelDepassementNb As New ImageInfo(Lig1, Cadre5Info.Y + Lig1, 0, 0)
     Dim LabelDepassementMax As New ImageInfo(130, Cadre5Info.Y + Lig1, 0, 0)
     Dim ValVitesseMoyenne As New ImageInfo(Col2, LabelVitesseMoyenne.Y, 0, 0)
@@ -650,85 +650,86 @@ Public Class Statistiques
             Loop
             cn &= c.ToString & ".txt"
 
-            'Ecriture
-            Dim sw As StreamWriter = New StreamWriter(cn, False, System.Text.Encoding.Default)
-            sw.WriteLine("+-------------------------+")
-            sw.WriteLine("|      VitesseLimite      |")
-            sw.WriteLine("+-------------------------+")
-            sw.WriteLine("")
-            ' The report header carries the save time in the culture's full date and time
-            ' pattern.
-            sw.WriteLine(Date.Now.ToString("F", System.Globalization.DateTimeFormatInfo.CurrentInfo))
-            sw.WriteLine("")
-            If Configuration.StatsSysteme = 0 Then 'international
-                sw.WriteLine(Textes(0) & " (" & Textes(28) & ")")
+            'Ecriture : Using closes the file even when a write fails.
+            Using sw As StreamWriter = New StreamWriter(cn, False, System.Text.Encoding.Default)
+                sw.WriteLine("+-------------------------+")
+                sw.WriteLine("|      VitesseLimite      |")
+                sw.WriteLine("+-------------------------+")
+                sw.WriteLine("")
+                ' The report header carries the save time in the culture's full date and time
+                ' pattern.
+                sw.WriteLine(Date.Now.ToString("F", System.Globalization.DateTimeFormatInfo.CurrentInfo))
+                sw.WriteLine("")
+                If Configuration.StatsSysteme = 0 Then 'international
+                    sw.WriteLine(Textes(0) & " (" & Textes(28) & ")")
+                    sw.WriteLine("---------------------------")
+                    ' The report keeps two decimals for speeds and three for altitudes, one more
+                    ' than the screen shows.
+                    sw.WriteLine(Textes(1) & " : " & Stats.VitesseMoyenne_kmh.ToString("##0.00", FormatNombre))
+                    sw.WriteLine(Textes(2) & " : " & Stats.VitesseMoyenneSansArrets_kmh.ToString("##0.00", FormatNombre))
+                    sw.WriteLine(Textes(3) & " : " & Stats.VitesseMax_kmh.ToString("##0.00", FormatNombre))
+                    sw.WriteLine(Textes(4) & " : " & Stats.VitesseMin_kmh.ToString("##0.00", FormatNombre))
+                Else 'us
+                    sw.WriteLine(Textes(0) & " (" & Textes(31) & ")")
+                    sw.WriteLine("---------------------------")
+                    sw.WriteLine(Textes(1) & " : " & Stats.VitesseMoyenne_mph.ToString("##0.00", FormatNombre))
+                    sw.WriteLine(Textes(2) & " : " & Stats.VitesseMoyenneSansArrets_mph.ToString("##0.00", FormatNombre))
+                    sw.WriteLine(Textes(3) & " : " & Stats.VitesseMax_mph.ToString("##0.00", FormatNombre))
+                    sw.WriteLine(Textes(4) & " : " & Stats.VitesseMin_mph.ToString("##0.00", FormatNombre))
+                End If
+                sw.WriteLine("")
+                sw.WriteLine(Textes(8))
                 sw.WriteLine("---------------------------")
-                ' The report keeps two decimals for speeds and three for altitudes, one more
-                ' than the screen shows.
-                sw.WriteLine(Textes(1) & " : " & Stats.VitesseMoyenne_kmh.ToString("##0.00", FormatNombre))
-                sw.WriteLine(Textes(2) & " : " & Stats.VitesseMoyenneSansArrets_kmh.ToString("##0.00", FormatNombre))
-                sw.WriteLine(Textes(3) & " : " & Stats.VitesseMax_kmh.ToString("##0.00", FormatNombre))
-                sw.WriteLine(Textes(4) & " : " & Stats.VitesseMin_kmh.ToString("##0.00", FormatNombre))
-            Else 'us
-                sw.WriteLine(Textes(0) & " (" & Textes(31) & ")")
-                sw.WriteLine("---------------------------")
-                sw.WriteLine(Textes(1) & " : " & Stats.VitesseMoyenne_mph.ToString("##0.00", FormatNombre))
-                sw.WriteLine(Textes(2) & " : " & Stats.VitesseMoyenneSansArrets_mph.ToString("##0.00", FormatNombre))
-                sw.WriteLine(Textes(3) & " : " & Stats.VitesseMax_mph.ToString("##0.00", FormatNombre))
-                sw.WriteLine(Textes(4) & " : " & Stats.VitesseMin_mph.ToString("##0.00", FormatNombre))
-            End If
-            sw.WriteLine("")
-            sw.WriteLine(Textes(8))
-            sw.WriteLine("---------------------------")
-            ' "T" is the culture's long time pattern, so times in the report include seconds.
-            sw.WriteLine(Textes(9) & " : " & Stats.DateHeureDepart.ToString("T", System.Globalization.DateTimeFormatInfo.CurrentInfo))
-            sw.WriteLine(Textes(10) & " : " & Stats.DateHeureArrivee.ToString("T", System.Globalization.DateTimeFormatInfo.CurrentInfo))
-            sw.WriteLine(Textes(11) & " : " & Stats.DureeTrajet.ToString("H:mm:ss"))
-            sw.WriteLine(Textes(12) & " : " & Stats.DureeArret.ToString("H:mm:ss"))
-            sw.WriteLine(Textes(13) & " : " & Stats.DureeBouchon.ToString("H:mm:ss"))
-            sw.WriteLine("")
-            If Configuration.StatsSysteme = 0 Then 'international
-                sw.WriteLine(Textes(6) & " (" & Textes(29) & ")")
-                sw.WriteLine("---------------------------")
-                sw.WriteLine(Textes(6) & " : " & Stats.DistanceParcourue_km.ToString("###0.000", FormatNombre))
-            Else 'us
-                sw.WriteLine(Textes(6) & " (" & Textes(32) & ")")
-                sw.WriteLine("---------------------------")
-                sw.WriteLine(Textes(6) & " : " & Stats.DistanceParcourue_miles.ToString("###0.000", FormatNombre))
-            End If
-            sw.WriteLine("")
-            If Configuration.StatsSysteme = 0 Then 'international
-                sw.WriteLine(Textes(15) & " (" & Textes(30) & ")")
-                sw.WriteLine("---------------------------")
-                sw.WriteLine(Textes(16) & " : " & Stats.AltitudeMax_metres.ToString("###0.000", FormatNombre))
-                sw.WriteLine(Textes(17) & " : " & Stats.AltitudeMin_metres.ToString("###0.000", FormatNombre))
-                sw.WriteLine(Textes(18) & " : " & Stats.DeniveleTotal_metres.ToString("###0.000", FormatNombre))
-                Dim Denivele_metres As Double
-                Denivele_metres = Stats.AltitudeMax_metres - Stats.AltitudeMin_metres
-                sw.WriteLine(Textes(19) & " : " & Denivele_metres.ToString("###0.000", FormatNombre))
-            Else 'us
-                sw.WriteLine(Textes(15) & " (" & Textes(33) & ")")
-                sw.WriteLine("---------------------------")
-                sw.WriteLine(Textes(16) & " : " & Stats.AltitudeMax_pieds.ToString("###0.000", FormatNombre))
-                sw.WriteLine(Textes(17) & " : " & Stats.AltitudeMin_pieds.ToString("###0.000", FormatNombre))
-                sw.WriteLine(Textes(18) & " : " & Stats.DeniveleTotal_pieds.ToString("###0.000", FormatNombre))
-                Dim Denivele_pieds As Double
-                Denivele_pieds = Stats.AltitudeMax_pieds - Stats.AltitudeMin_pieds
-                sw.WriteLine(Textes(19) & " : " & Denivele_pieds.ToString("###0.000", FormatNombre))
-            End If
-            sw.WriteLine("")
-            If Configuration.StatsSysteme = 0 Then 'international
-                sw.WriteLine(Textes(21) & " (" & Textes(28) & ")")
-                sw.WriteLine("---------------------------")
-                sw.WriteLine(Textes(22) & " : " & Stats.NbDepassements.ToString("##0", FormatNombre))
-                sw.WriteLine(Textes(23) & " : +" & Stats.DepassementMax_kmh.ToString("##0.0", FormatNombre))
-            Else 'us
-                sw.WriteLine(Textes(21) & " (" & Textes(31) & ")")
-                sw.WriteLine("---------------------------")
-                sw.WriteLine(Textes(22) & " : " & Stats.NbDepassements.ToString("##0", FormatNombre))
-                sw.WriteLine(Textes(23) & " : +" & Stats.DepassementMax_mph.ToString("##0.0", FormatNombre))
-            End If
-            sw.Close()
+                ' "T" is the culture's long time pattern, so times in the report include seconds.
+                sw.WriteLine(Textes(9) & " : " & Stats.DateHeureDepart.ToString("T", System.Globalization.DateTimeFormatInfo.CurrentInfo))
+                sw.WriteLine(Textes(10) & " : " & Stats.DateHeureArrivee.ToString("T", System.Globalization.DateTimeFormatInfo.CurrentInfo))
+                sw.WriteLine(Textes(11) & " : " & Stats.DureeTrajet.ToString("H:mm:ss"))
+                sw.WriteLine(Textes(12) & " : " & Stats.DureeArret.ToString("H:mm:ss"))
+                sw.WriteLine(Textes(13) & " : " & Stats.DureeBouchon.ToString("H:mm:ss"))
+                sw.WriteLine("")
+                If Configuration.StatsSysteme = 0 Then 'international
+                    sw.WriteLine(Textes(6) & " (" & Textes(29) & ")")
+                    sw.WriteLine("---------------------------")
+                    sw.WriteLine(Textes(6) & " : " & Stats.DistanceParcourue_km.ToString("###0.000", FormatNombre))
+                Else 'us
+                    sw.WriteLine(Textes(6) & " (" & Textes(32) & ")")
+                    sw.WriteLine("---------------------------")
+                    sw.WriteLine(Textes(6) & " : " & Stats.DistanceParcourue_miles.ToString("###0.000", FormatNombre))
+                End If
+                sw.WriteLine("")
+                If Configuration.StatsSysteme = 0 Then 'international
+                    sw.WriteLine(Textes(15) & " (" & Textes(30) & ")")
+                    sw.WriteLine("---------------------------")
+                    sw.WriteLine(Textes(16) & " : " & Stats.AltitudeMax_metres.ToString("###0.000", FormatNombre))
+                    sw.WriteLine(Textes(17) & " : " & Stats.AltitudeMin_metres.ToString("###0.000", FormatNombre))
+                    sw.WriteLine(Textes(18) & " : " & Stats.DeniveleTotal_metres.ToString("###0.000", FormatNombre))
+                    Dim Denivele_metres As Double
+                    Denivele_metres = Stats.AltitudeMax_metres - Stats.AltitudeMin_metres
+                    sw.WriteLine(Textes(19) & " : " & Denivele_metres.ToString("###0.000", FormatNombre))
+                Else 'us
+                    sw.WriteLine(Textes(15) & " (" & Textes(33) & ")")
+                    sw.WriteLine("---------------------------")
+                    sw.WriteLine(Textes(16) & " : " & Stats.AltitudeMax_pieds.ToString("###0.000", FormatNombre))
+                    sw.WriteLine(Textes(17) & " : " & Stats.AltitudeMin_pieds.ToString("###0.000", FormatNombre))
+                    sw.WriteLine(Textes(18) & " : " & Stats.DeniveleTotal_pieds.ToString("###0.000", FormatNombre))
+                    Dim Denivele_pieds As Double
+                    Denivele_pieds = Stats.AltitudeMax_pieds - Stats.AltitudeMin_pieds
+                    sw.WriteLine(Textes(19) & " : " & Denivele_pieds.ToString("###0.000", FormatNombre))
+                End If
+                sw.WriteLine("")
+                If Configuration.StatsSysteme = 0 Then 'international
+                    sw.WriteLine(Textes(21) & " (" & Textes(28) & ")")
+                    sw.WriteLine("---------------------------")
+                    sw.WriteLine(Textes(22) & " : " & Stats.NbDepassements.ToString("##0", FormatNombre))
+                    sw.WriteLine(Textes(23) & " : +" & Stats.DepassementMax_kmh.ToString("##0.0", FormatNombre))
+                Else 'us
+                    sw.WriteLine(Textes(21) & " (" & Textes(31) & ")")
+                    sw.WriteLine("---------------------------")
+                    sw.WriteLine(Textes(22) & " : " & Stats.NbDepassements.ToString("##0", FormatNombre))
+                    sw.WriteLine(Textes(23) & " : +" & Stats.DepassementMax_mph.ToString("##0.0", FormatNombre))
+                End If
+                sw.Close()
+            End Using
 
             ' Shows the full path of the written file.
             MessageBox.Show(Textes(26) & cn)

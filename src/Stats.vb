@@ -38,6 +38,7 @@ Public Class Stats
     Private TempsCourant As Integer
     Private TempsPrecedent As Integer
     Private TempsInitial As Integer
+    Private TempsRoulage As Integer
 
     Private Vitesse_prec As Double
     Private Altitude_prec As Double
@@ -50,6 +51,7 @@ Public Class Stats
         VitesseMoyenne_mph = 0
         VitesseMoyenneSansArrets_kmh = 0
         VitesseMoyenneSansArrets_mph = 0
+        TempsRoulage = 0
 
         VitesseMax_kmh = 0
         VitesseMax_mph = 0
@@ -167,9 +169,10 @@ Public Class Stats
         ' Moyenne :
         VitesseMoyenne_kmh = ((VitesseMoyenne_kmh * (TempsPrecedent - TempsInitial)) + (Vitesse * Intervalle)) / (TempsCourant - TempsInitial)
 
-        ' Moyenne (sur le parcours roulé) :
+        ' Moyenne (sur le parcours roulé) : weighted by the time spent moving only.
         If Vitesse > 1 Then
-            VitesseMoyenneSansArrets_kmh = ((VitesseMoyenneSansArrets_kmh * (TempsPrecedent - TempsInitial)) + (Vitesse * Intervalle)) / (TempsCourant - TempsInitial)
+            VitesseMoyenneSansArrets_kmh = ((VitesseMoyenneSansArrets_kmh * TempsRoulage) + (Vitesse * Intervalle)) / (TempsRoulage + Intervalle)
+            TempsRoulage += Intervalle
         End If
 
         ' Vitesse max : 

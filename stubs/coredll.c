@@ -14,7 +14,8 @@ int GetTickCount(void)
     return (int)(t.tv_sec * 1000 + t.tv_nsec / 1000000);
 }
 
-/* Returns whether the file exists, with its backslashes read as slashes. */
+/* Returns whether the file exists, with its backslashes read as slashes. Mono passes the ByVal
+ * String of a Declare as a byte string (UTF-8) whatever the Declare's character set. */
 int PlaySound(const char *name, void *module, int flags)
 {
     char path[4096];

@@ -24,6 +24,12 @@ Public Class ListeDesPays
         Assert.False(Liste.SetPays("Court"))
         Assert.Equal("Espagne", Liste.NomPays)
 
+        File.WriteAllText(Fichier, vbLf & "[Ouvert" & vbLf & "[Espagne]" & vbLf & Limites & vbLf & vbLf & "[Court]" & vbLf & "Limite1=30" & vbLf & "[Etats]" & vbLf & "Systeme=US" & vbLf & Limites & vbLf & "commentaire" & vbLf & "[Bref]" & vbLf & "Lim" & vbLf & "[Dernier]")
+        Conf = Reglages()
+        Liste = New Pays
+        Liste.Initialisation(Fichier, Conf)
+        Assert.Equal({"Espagne", "Etats", ""}, Enumerable.Range(0, 3).Select(Function(i) Partie(Of Label)(Conf, "LabelPays" & i).Text))
+
         Conf = Reglages()
         Liste = New Pays
         Liste.Initialisation(Path.Combine(Dossier, "Absent.ini"), Conf)
@@ -32,6 +38,8 @@ Public Class ListeDesPays
         Assert.Equal("France", Partie(Of Label)(Conf, "LabelPays0").Text)
         Assert.Equal({30, 50, 70, 90, 110, 130}, Liste.Limite.Take(6))
         Assert.Equal("80", Liste.GetLimitePluie("90"))
+        Liste.Precedent("France")
+        Assert.Equal("France", Liste.NomPays)
     End Sub
 
     <Fact>

@@ -22,6 +22,14 @@ Public Class Positions
         Assert.Contains("Cap : 45°", Texte)
         Assert.Contains("Vitesse : 100km/h", Texte)
         Assert.Matches("<wpt lat=""48.85000"" lon=""2.35000""> <name>\d\d/\d\d/\d{4} \d\d:\d\d:\d\d 45</name> </wpt>", Texte)
+
+        Recu.AlimNMEA(Simulateur.Phrase("GPGGA,120000.00,3330.0000,S,07036.0000,W,1,08,0.9,120.5,M,47.3,M,,"))
+        Touche(Fenetre, "OnKeyDown", Keys.Enter)
+        Tic(Fenetre, "CapturePosition")
+        Texte = File.ReadAllText(Fichier)
+        Assert.Contains("Latitude : -33.50000° S", Texte)
+        Assert.Contains("Longitude : -70.60000° W", Texte)
+        Assert.Contains("<wpt lat=""-33.50000"" lon=""-70.60000"">", Texte)
         Ferme(Fenetre)
     End Sub
 

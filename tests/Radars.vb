@@ -20,6 +20,12 @@ Public Class Radars
             Recepteur.Envoie(Position(48.8572, 2.35))
             Attend(Function() Recu.Latitude_num > 48.857)
             Assert.Contains("Radar_10.wav", Sons(Sub() Tic(Fenetre, "MajEtControle")))
+
+            Recepteur.Envoie(Simulateur.Phrases(DateTime.UtcNow, 48.8572, 2.35, 0, 0, True))
+            Attend(Function() Recu.EtatGPS = 0)
+            Tic(Fenetre, "MajEtControle")
+            Recepteur.Envoie(Position(48.8572, 2.35))
+            Attend(Function() Recu.EtatGPS = 1)
         End Using
         Tape(Fenetre, 120, 250)
         Assert.Equal(130, Choix.Limite)

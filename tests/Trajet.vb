@@ -81,6 +81,14 @@ Public Class Trajet
         Assert.True(Releves.DureeBouchon.Ticks > 0)
         Assert.InRange(Releves.VitesseMoyenneSansArrets_kmh, 50, 70)
 
+        Dim Depart As New Stats
+        Depart.AjouteIntervalle(0, 100, 48.85, 2.35)
+        Threading.Thread.Sleep(300)
+        Depart.AjouteIntervalle(0, 100, 48.85, 2.35)
+        Threading.Thread.Sleep(100)
+        Depart.AjouteIntervalle(50, 100, 48.851, 2.35)
+        Assert.Equal(50, Depart.VitesseMoyenneSansArrets_kmh, 6)
+
         Releves.Depassement(1, 12, "METRIQUE")
         Assert.Equal(7.4568, Releves.DepassementMax_mph, 4)
         Releves.Depassement(0, 10, "US")

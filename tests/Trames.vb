@@ -16,6 +16,7 @@ Public Class Trames
         Assert.Equal(0, Recu.AlimNMEA(Bonne.Replace("*5B", "*5C")))
         Assert.Equal(0, Recu.AlimNMEA(Bonne.Replace("*5B", "*5b")))
         Assert.Equal(0, Recu.AlimNMEA("$" & Rmc & vbCrLf))
+        Assert.Equal(0, Recu.AlimNMEA(""))
         Assert.Equal(0, Recu.Vitesse)
         Assert.Equal(1, Recu.AlimNMEA(Simulateur.Phrase("GPZDA,120000.00,15,12,2026,00,00")))
         Assert.Equal(2, Recu.AlimNMEA(Bonne))
@@ -51,6 +52,8 @@ Public Class Trames
 
         Alimente(Recu, Simulateur.Phrase("GPGSV,2,1,05,03,62,045,44,06,48,120,41,09,35,200,00,12,71,300,45") & Simulateur.Phrase("GPGSV,2,2,05,15,22,080,33"))
         Assert.Equal({"03", "06", "", "12", "15", "", "", "", "", "", "", "", ""}, Recu.SatInView)
+        Alimente(Recu, Simulateur.Phrase("GPGSV,4,4,14,40,10,100,30,41,12,110,31"))
+        Assert.Equal("40", Recu.SatInView(12))
         Alimente(Recu, Simulateur.Phrase("GPGSA,A,2,03,12,,,,,,,,,,,1.6,0.9,1.3"))
         Assert.Equal({True, False, False, True, False}, Recu.SatFix.Take(5))
         Assert.Equal(2, Recu.NbSats)
