@@ -56,11 +56,11 @@ Partial Public Class Configuration
         ' The trailing comma from PaysCoches yields one extra final element; elements that match
         ' no label text are ignored.
         ListPays = PaysCoche.Split(",")
-        Dim foo As String
-        For Each foo In ListPays
+        Dim NomPays As String
+        For Each NomPays In ListPays
             ' Matching is by exact label text and stops at the first Case that matches, so two
             ' labels with the same text would only ever check the box of the earlier Case.
-            Select Case foo
+            Select Case NomPays
                 Case LabelPays0.Text
                     CBPays0.Checked = True
                 Case LabelPays1.Text
