@@ -12,7 +12,7 @@ Public Class Trace
         Assert.True(Boite.Visible)
         Using Recepteur As New Recepteur(Fenetre)
             Recepteur.Envoie(Position(48.85, 2.35) & "$GPRMC,faux*00" & vbCrLf & Position(48.85, 2.35))
-            Attend(Function() Boite.Text.Contains("$GPGSA") AndAlso Boite.Text.Contains("-- Trame invalide --"))
+            Attend(Function() Boite.Text.Contains("$GPRMC,faux*00" & vbCrLf & "-- Trame invalide --"))
         End Using
         Assert.StartsWith("Port Com : COM3", Boite.Text)
         Assert.Contains("$GPRMC,faux*00" & vbCrLf & "-- Trame invalide --", Boite.Text)
